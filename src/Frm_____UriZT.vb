@@ -573,6 +573,7 @@ Partial Public Class mFrm集計合計
 
         'Group
         mstrSQL_Group = ""
+        subTable_Chk_Clear()
         '基本集計項目
         subSITZT_基本()
         '明細集計項目

@@ -653,7 +653,23 @@ Next_Line:
         Dim adccKey(mintGROUP_Max) As DataColumn
 
         strSORT = ""
-        If gParaソート(int順).blnSort_Flag = True Then
+        For int順 = 0 To mintGROUP_Max
+            int基本項目 = mintGroup(int順)
+            ' Key columns are Long, default to 0, and are named with the same aliases as
+            ' the SQL, so query columns map onto them by name.
+            adccKey(int順) = mdtb合計.Columns.Add(mstr基本(int基本項目), GetType(Long))
+            mdtb合計.Columns(mstr基本(int基本項目)).DefaultValue = 0
+            If int順 = 0 Then
+                ' The default sort follows the grouping order as a comma list. For
+                ' example, keys 3 then 1 sort by the store alias and then the date alias.
+                strSORT = strSORT & mstr基本(int基本項目)
+            Else
+                strSORT = strSORT & "," & mstr基本(int基本項目)
+            End If
+        Next
+        ' Where the caller has set sort entries, they replace the default order.
+        If Array.Exists(gParaソート, Function(udtソート) udtソート.blnSort_Flag) Then
+            strSORT = ""
             For int順 = 1 To 5
                 If gParaソート(int順).blnSort_Flag Then
                     strSORT = strSORT & gParaソート(int順).strSort_Name
@@ -663,21 +679,7 @@ Next_Line:
                     strSORT = strSORT & " ,  "
                 End If
             Next
-        Else
-            For int順 = 0 To mintGROUP_Max
-                int基本項目 = mintGroup(int順)
-                ' Key columns are Long, default to 0, and are named with the same aliases as
-                ' the SQL, so query columns map onto them by name.
-                adccKey(int順) = mdtb合計.Columns.Add(mstr基本(int基本項目), GetType(Long))
-                mdtb合計.Columns(mstr基本(int基本項目)).DefaultValue = 0
-                If int順 = 0 Then
-                    ' The default sort follows the grouping order as a comma list. For
-                    ' example, keys 3 then 1 sort by the store alias and then the date alias.
-                    strSORT = strSORT & mstr基本(int基本項目)
-                Else
-                    strSORT = strSORT & "," & mstr基本(int基本項目)
-                End If
-            Next
+            strSORT = strSORT.TrimEnd(" "c, ","c)
         End If
         ' With the grouping columns as the primary key, a second row with the same key
         ' combination cannot be added to the table.

@@ -463,6 +463,8 @@ Partial Public Class mFrm集計合計
         'Group部の設定を行う
         mstrSQL_Group = ""
 
+        subTable_Chk_Clear() '取得項目ﾃｰﾌﾞﾙフラグのクリア
+
         '取得項目１From部の設定を行う
         Call suburtzt00_基本()
 
