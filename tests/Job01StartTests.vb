@@ -51,4 +51,13 @@ Public Class Job01StartTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub FailingQueryIsLoggedWithItsSQLAndCancelsTheRun()
+        Rows("")
+        File.Delete(strLog)
+        Dim frm = Run("1", "", "5")
+        Assert.True(frm.gblnCancel)
+        Assert.Contains("ERR ,Frm集計合計  SELECT  ,+SUM(", File.ReadAllText(strLog))
+    End Sub
+
 End Class
