@@ -13,6 +13,15 @@ Public Class Job09To11ImportTests
     End Sub
 
     <Fact>
+    Public Sub HTHistoryCarriesTheCustomerMasterColumnsOrBlanks()
+        Rows("")
+        Rows("KMF", "CD=1 CCD=501 NM=山田 UDATE=20250101")
+        Rows("URTZT", "KYAKU=1 CCD=501 DATA1=2", "KYAKU=1 CCD=501 DATA1=3", "KYAKU=2 CCD=999 DATA1=4")
+        Assert.Equal("GKAYKU=1 URI_HT_KSUU=5 URI_HT_UDATE=20250101 URI_HT_NAME=山田" & vbLf &
+                     "GKAYKU=2 URI_HT_KSUU=4 URI_HT_UDATE=0 URI_HT_NAME= ", Table(Run("34", "12", "1,21,23")))
+    End Sub
+
+    <Fact>
     Public Sub AnalysisSumsDKUBN80AndItsGrandTotal()
         Rows("")
         Rows("URTZT", "TENPO=1 KUBN=1 DKUBN=80 DATA1=10 DATA2=1 DATA13=100", "TENPO=1 KUBN=2 DKUBN=80 DATA1=5",
