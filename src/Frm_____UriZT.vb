@@ -9,7 +9,7 @@ Partial Public Class mFrm集計合計
     Private Const C_明細 As Integer = 40 '明細項目数
     '---------------------------------------------
     ''' <summary>
-    ''' C_予６ is how many basic items subSITZT_Where checks for conditions.
+    ''' C_予６ is item 20 of 基本, 明細 and 取得.
     ''' </summary>
     Private Const C_予６ As Integer = 20
 
@@ -744,7 +744,7 @@ Partial Public Class mFrm集計合計
     Private Sub subSITZT_Where()
         '欠品Where
         Dim intLoopWhere As Integer
-        For intLoopWhere = 1 To C_予６
+        For intLoopWhere = 1 To 25
             With gPara基本(intLoopWhere)
                 If .blnWhereFlag Then
                     Select Case intLoopWhere

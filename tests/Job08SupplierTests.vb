@@ -22,4 +22,15 @@ Public Class Job08SupplierTests
         Assert.Equal("GTENGRP=10 URI_DKEI=1 SIR_DKEI=300" & vbLf & "GTENGRP=20 URI_DKEI=1 SIR_DKEI=400", Table(frm))
     End Sub
 
+    <Fact>
+    Public Sub StoreGroupAndBusinessTypeFilterSupplierSlips()
+        Rows("")
+        Rows("TENPO", "CD=1 GRUP=10 GYOUTAICD=100", "CD=2 GRUP=20 GYOUTAICD=100")
+        Rows("SITZT", "TENPO=1 KUBN=1 TDKEI=300", "TENPO=2 KUBN=1 TDKEI=400", "TENPO=3 KUBN=1 TDKEI=500")
+        Assert.Equal("GTENPO=1 SIR_DKEI=300", Table(Run("21", "3", "3", Sub(f)
+                                                                          Range(f, 24, 10, 10)
+                                                                          Range(f, 25, 100, 100)
+                                                                      End Sub)))
+    End Sub
+
 End Class
