@@ -38,11 +38,10 @@ Public Module Helper
         End Using
     End Sub
 
-    ' Runs the dialog with 取得 tables, grouping keys in order and detail items, after setup; onTick
-    ' is called while it runs. Message boxes are counted and closed.
+    ' Runs the dialog with 取得 tables, grouping keys in order and detail items, after setup.
+    ' Message boxes are counted and closed.
     Public Function Run(str取得 As String, strKeys As String, str明細 As String,
-                        Optional setup As Action(Of mFrm集計合計) = Nothing,
-                        Optional onTick As Action(Of mFrm集計合計) = Nothing) As mFrm集計合計
+                        Optional setup As Action(Of mFrm集計合計) = Nothing) As mFrm集計合計
         Dim frm As New mFrm集計合計
         frm.subPara_new()
         For Each strItem In str取得.Split({","c}, StringSplitOptions.RemoveEmptyEntries)
@@ -64,7 +63,6 @@ Public Module Helper
                                          intMessages += 1
                                          f.Close()
                                      Next
-                                     onTick?.Invoke(frm)
                                  End Sub
             tmr.Start()
             frm.ShowDialog()

@@ -33,13 +33,12 @@ Public Class Job16To18ResultTests
         Rows("")
         Rows("URTZT", "TENPO=1 KUBN=1 DKUBN=0 DATA3=1")
         File.Delete(strLog)
-        Dim blnClicked As Boolean
-        Dim frm = Run("1,2,3,5,6,7,8,9,10,11,12,13,14,15,16,17,18", "3", "5", Sub(f) f.gblnFrmDisp = True,
-                      Sub(f)
-                          If blnClicked OrElse CType(f.Controls("pbrsyori"), ProgressBar).Value = 0 Then Return
-                          blnClicked = True
-                          f.BeginInvoke(New Action(AddressOf CType(f.Controls("btnCancel"), Button).PerformClick))
-                      End Sub)
+        ' The button's caption changes as each chosen table starts; the click comes after that.
+        Dim frm = Run("1,2,3", "3", "5", Sub(f)
+                                             f.gblnFrmDisp = True
+                                             Dim btn = CType(f.Controls("btnCancel"), Button)
+                                             AddHandler btn.TextChanged, Sub() If Not f.gblnCancel Then f.BeginInvoke(New Action(AddressOf btn.PerformClick))
+                                         End Sub)
         Assert.True(frm.gblnCancel)
         Assert.Equal(1, intMessages)
         Assert.Contains("ユーザーキャンセルされました。", File.ReadAllText(strLog))
