@@ -13,7 +13,7 @@ Module Program
             frm.gPara取得(CInt(str取得)).blnGetFlag = True
         Next
         Dim intGroup As Integer = 0
-        For Each strKey In args(1).Split(","c)
+        For Each strKey In args(1).Split({","c}, StringSplitOptions.RemoveEmptyEntries)
             frm.gPara基本(CInt(strKey)).intGroup = intGroup
             intGroup += 1
         Next
