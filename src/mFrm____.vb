@@ -737,9 +737,9 @@ Partial Public Class mFrm集計合計
                                     Call subKMF_Add()
                                 End If
                                 If .lngFrom = .lngTo Then
-                                    mstrSQL_From1 = mstrSQL_From1 & "  AND  NVL(G.CHIKU , 0) = " & .lngFrom
+                                    mstrSQL_Where1 = mstrSQL_Where1 & "  AND  NVL(G.CHIKU , 0) = " & .lngFrom
                                 Else
-                                    mstrSQL_From1 = mstrSQL_From1 & "  AND  NVL(G.CHIKU , 0 ) BETWEEN " & .lngFrom & " AND " & .lngTo
+                                    mstrSQL_Where1 = mstrSQL_Where1 & "  AND  NVL(G.CHIKU , 0 ) BETWEEN " & .lngFrom & " AND " & .lngTo
                                 End If
                             End If
 
@@ -799,6 +799,7 @@ Partial Public Class mFrm集計合計
         mstrSQL_Where1 = mstrSQL_Where1 & "  AND  Z.TENPO  = A.TENPO "
         mstrSQL_Where1 = mstrSQL_Where1 & "  AND  Z.REGNO  = A.REGNO "
         mstrSQL_Where1 = mstrSQL_Where1 & "  AND  Z.DENP   = A.DENP  "
+        If gPara基本(C_時間帯).intGroup <> 99 Then mstrSQL_Where1 = mstrSQL_Where1 & "  AND  A.UTIME  BETWEEN F.EVALUE1 AND F.EVALUE2 "
 
         Exit Sub
 

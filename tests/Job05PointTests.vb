@@ -35,4 +35,15 @@ Public Class Job05PointTests
         Assert.Equal("GTENGRP=10 URI_KSUU=1000 URI_PH_KSUU=1050" & vbLf & "GTENGRP=20 URI_KSUU=700 URI_PH_KSUU=0", Table(frm))
     End Sub
 
+    <Fact>
+    Public Sub PointHistoryTakesTheAreaFilterAndEachSlipsOwnTimeBand()
+        Rows("")
+        Rows("KMF", "CD=1 CCD=501 CHIKU=5", "CD=2 CCD=502 CHIKU=6")
+        Rows("SNAME", "MAIN=5 SUB=1 VALUE1=0 VALUE2=115959", "MAIN=5 SUB=2 VALUE1=120000 VALUE2=175959", "MAIN=5 SUB=3 VALUE1=180000 VALUE2=235959")
+        Rows("URTZT", "S_DATE=20260105 TENPO=1 REGNO=1 DENP=1 CCD=501 UTIME=90000 KUBN=1 DKUBN=28 DATA3=10",
+                      "S_DATE=20260105 TENPO=1 REGNO=1 DENP=2 CCD=502 UTIME=150000 KUBN=1 DKUBN=28 DATA3=20")
+        Assert.Equal("GDENP=1 URI_PH_DKEI=10", Table(Run("20", "16", "3", Sub(f) Range(f, 20, 5, 5))))
+        Assert.Equal("GTZONE=1 GDENP=1 URI_PH_DKEI=10" & vbLf & "GTZONE=2 GDENP=2 URI_PH_DKEI=20", Table(Run("20", "18,16", "3")))
+    End Sub
+
 End Class
