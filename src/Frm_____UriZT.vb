@@ -800,7 +800,9 @@ Partial Public Class mFrm集計合計
                         Case 9
                         Case 10
                         Case 11 '担当者
-                            If .lngFrom = .lngTo Then
+                            If mblnTantoFree = True Then
+                                mstrSQL_Where += "  AND  A.TANTO " & mstrWhereInTanto
+                            ElseIf .lngFrom = .lngTo Then
                                 mstrSQL_Where = mstrSQL_Where + "  AND  A.TANTO = " & .lngFrom
                                 Continue For
                             Else

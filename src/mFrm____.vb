@@ -683,7 +683,9 @@ Partial Public Class mFrm集計合計
                         Case 10
 
                         Case 11
-                            If .lngFrom = .lngTo Then
+                            If mblnTantoFree Then
+                                mstrSQL_From1 = mstrSQL_From1 & "  AND  Y.TANTO " & mstrWhereInTanto
+                            ElseIf .lngFrom = .lngTo Then
                                 mstrSQL_From1 = mstrSQL_From1 & "  AND  Y.TANTO = " & .lngFrom
                             Else
                                 ' The range 0 to 9999999999999 or more means all staff and adds no

@@ -42,6 +42,20 @@ Public Class Job03FilterTests
     End Sub
 
     <Fact>
+    Public Sub FreeStaffListWinsOverTheRangeOnSupplierSlipsAndPointHistory()
+        Rows("")
+        Rows("SITZT", "TENPO=1 TANTO=7 KUBN=1 TDKEI=300", "TENPO=1 TANTO=8 KUBN=1 TDKEI=400", "TENPO=1 TANTO=10 KUBN=1 TDKEI=500")
+        Rows("URTZT", "S_DATE=20260105 TENPO=1 REGNO=1 DENP=1 TANTO=7 KUBN=1 DKUBN=28 DATA3=10",
+                      "S_DATE=20260105 TENPO=1 REGNO=1 DENP=2 TANTO=8 KUBN=1 DKUBN=28 DATA3=20")
+        Assert.Equal("GTENPO=1 URI_PH_DKEI=20 SIR_DKEI=900", Table(Run("20,21", "3", "3", Sub(f)
+                                                                                               Range(f, 11, 7, 7)
+                                                                                               f.mblnTantoFree = True
+                                                                                               f.mudtTanto_SET = {8, 10}
+                                                                                               f.mintTanto_Free_MAX = 2
+                                                                                           End Sub)))
+    End Sub
+
+    <Fact>
     Public Sub CustomerCardCodeBecomesCDThroughKMFAndACodeNotFoundIsKept()
         Rows("")
         Rows("KMF", "CD=7 CCD=5001")
