@@ -539,6 +539,7 @@ Partial Public Class mFrm集計合計
             fncDATA_Get = mdtb合計.Rows.Count
 
         Catch ex As Exception
+            If Not drMate Is Nothing Then drMate.Close()
             ' On failure the SQL text is logged, the run is cancelled and gintRowCo is set to 0,
             ' so the loop ends after this table.
             gobjCommDB.psbログ出力ERR("," & gstrPGMID, mstrSQL, Nothing)
