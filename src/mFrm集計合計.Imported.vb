@@ -131,7 +131,7 @@ Partial Public Class mFrm集計合計
         subTable_Chk_Clear()
 
         '   どこのテーブルを使うかチェックしている
-        Call suburtzt00_基本()
+        Call subURTZT00_基本()
         Call subURTZT23_Item(int取得)
         Call subURTZT00_Where()
 
@@ -232,7 +232,7 @@ Partial Public Class mFrm集計合計
         subTable_Chk_Clear()
 
         '   どこのテーブルを使うかチェックしている
-        Call suburtzt00_基本()
+        Call subURTZT00_基本()
         Call subURTZT50_Item(int取得)
         Call subURTZT00_Where()
 
@@ -317,7 +317,7 @@ Partial Public Class mFrm集計合計
         subTable_Chk_Clear()
 
         '   どこのテーブルを使うかチェックしている
-        Call suburtzt00_基本()
+        Call subURTZT00_基本()
         Call subURTZT60_Item(int取得)
         Call subURTZT00_Where()
 
@@ -405,7 +405,7 @@ Partial Public Class mFrm集計合計
         subTable_Chk_Clear()
 
         '   どこのテーブルを使うかチェックしている
-        Call suburtzt00_基本()
+        Call subURTZT00_基本()
         Call subURTZTHT_Item(int取得)
         Call subURTZT00_Where()
 
@@ -534,7 +534,7 @@ Partial Public Class mFrm集計合計
         subTable_Chk_Clear()
 
         '   どこのテーブルを使うかチェックしている
-        Call suburtzt00_基本()
+        Call subURTZT00_基本()
         Call subUrtztテンダー_Item(int取得)
         Call subURTZT00_Where()
 

@@ -225,7 +225,7 @@ Partial Public Class mFrm集計合計
 		subTable_Chk_Clear()
 
 		'基本項目(KEY項目　日付範囲指定・グループ・店舗　顧客範囲指定)
-		Call suburtzt00_基本()
+		Call subURTZT00_基本()
 
 		'取得項目
 		Call subURTZT24_Item(int取得)
@@ -311,7 +311,7 @@ Partial Public Class mFrm集計合計
 		subTable_Chk_Clear()
 
 		'基本項目(KEY項目　日付範囲指定・グループ・店舗　顧客範囲指定)
-		Call suburtzt00_基本()
+		Call subURTZT00_基本()
 
 		'取得項目
 		Call subURTZT28_Item(int取得)
@@ -404,7 +404,7 @@ Partial Public Class mFrm集計合計
 		subTable_Chk_Clear()
 
 		'基本項目(KEY項目　日付範囲指定・グループ・店舗　顧客範囲指定)
-		Call suburtzt00_基本()
+		Call subURTZT00_基本()
 
 		'取得項目
 		Call subURTZT12_Item(int取得)
@@ -502,7 +502,7 @@ Partial Public Class mFrm集計合計
 		subTable_Chk_Clear()
 
 		'基本項目(KEY項目　日付範囲指定・グループ・店舗　顧客範囲指定)
-		Call suburtzt00_基本()
+		Call subURTZT00_基本()
 
 		Call subURTZT最終Point_Item(int取得)
 
@@ -638,7 +638,7 @@ Partial Public Class mFrm集計合計
 		subTable_Chk_Clear()
 
 		'基本項目(KEY項目　日付範囲指定・グループ・店舗　顧客範囲指定)
-		Call suburtzt00_基本()
+		Call subURTZT00_基本()
 
 		'取得項目
 		Call subURTZT顧客数_Item(int取得)

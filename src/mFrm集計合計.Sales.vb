@@ -50,7 +50,7 @@ Partial Public Class mFrm集計合計
 		' Join flags are reset before each build so flags from an earlier query do not stop the
 		' needed joins being added again.
 		Call subTable_Chk_Clear()
-		Call suburtzt00_基本()
+		Call subURTZT00_基本()
 		Call subURTZT00_Item(int取得)
 		Call subURTZT00_Where()
 
@@ -58,7 +58,7 @@ Partial Public Class mFrm集計合計
 		' column before the items are appended.
 		mstrSQL = mstrSQL_Head & mstrSQL_Item & mstrSQL_From & mstrSQL_Where & mstrSQL_Group
 	End Sub
-	Private Sub suburtzt00_基本()
+	Private Sub subURTZT00_基本()
 		Dim int基本 As Integer
 
 		' Walks indexes 0 to mintGROUP_Max inclusive, so mintGroup needs mintGROUP_Max + 1
@@ -642,7 +642,7 @@ Partial Public Class mFrm集計合計
 		End If
 		mstrSQL_Group = ""
 		Call subTable_Chk_Clear()
-		Call suburtzt00_基本()
+		Call subURTZT00_基本()
 		Call subURTZT01_Item(int取得)
 		Call subURTZT00_Where()
 

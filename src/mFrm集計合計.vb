@@ -407,7 +407,7 @@ Partial Public Class mFrm集計合計
         Call subURTZT00_基本()
 
         '取得項目１From部の設定を行う
-        Call subURTZT_PontH_Item(int取得)
+        Call subURTZT_PointH_Item(int取得)
         'ﾃｰﾌﾞﾙのJoin を行う
 
         ''Where命令の作成
@@ -466,17 +466,17 @@ Partial Public Class mFrm集計合計
         subTable_Chk_Clear() '取得項目ﾃｰﾌﾞﾙフラグのクリア
 
         '取得項目１From部の設定を行う
-        Call suburtzt00_基本()
+        Call subURTZT00_基本()
 
         '取得項目１From部の設定を行う
-        Call subURTZT_PontH_Item(int取得)
+        Call subURTZT_PointH_Item(int取得)
         'ﾃｰﾌﾞﾙのJoin
         '    ﾃｰﾌﾞﾙのJoin条件のWhere
 
 
         ''Where命令の作成
 
-        Call subURZTZ_PointH_Where()
+        Call subURTZT_PointH_Where()
 
         '    Select 文生成
         mstrSQL = mstrSQL_Head & mstrSQL_Item & _
@@ -492,7 +492,7 @@ Partial Public Class mFrm集計合計
     ''' Unlike subURTZT101_Item, this loop stops at item 30, and only items 1 to 13 produce SUM
     ''' columns. Items 31 to 40 never appear in the point-history or all-type queries.
     ''' </summary>
-    Private Sub subURTZT_PontH_Item(ByVal int取得 As Integer)
+    Private Sub subURTZT_PointH_Item(ByVal int取得 As Integer)
 
         '2010/04/14 追加
 
@@ -588,12 +588,12 @@ Partial Public Class mFrm集計合計
     ''' join condition of its own, and without the Where1 conditions it would be cross-joined with
     ''' every row of A.
     ''' </summary>
-    Private Sub subURZTZ_PointH_Where()
+    Private Sub subURTZT_PointH_Where()
 
         '    売マス対応
-        Call subURZTZ_PointH_From1_Set()
+        Call subURTZT_PointH_From1_Set()
         'From
-        Call subURZTZ_PointH_Where1_Set()
+        Call subURTZT_PointH_Where1_Set()
         'Where
 
     End Sub
@@ -603,7 +603,7 @@ Partial Public Class mFrm集計合計
     ''' staff, customer, register and type ranges. The fragment starts with a comma because it is
     ''' appended to the FROM list after URTZT A.
     ''' </summary>
-    Private Sub subURZTZ_PointH_From1_Set()
+    Private Sub subURTZT_PointH_From1_Set()
 
         Dim int As Integer  'ループカウンター
 
@@ -793,7 +793,7 @@ Partial Public Class mFrm集計合計
     ''' The conditions start with AND, so they depend on the WHERE already opened in mstrSQL_Where.
     ''' They must cover the same four columns that Z is grouped by.
     ''' </summary>
-    Private Sub subURZTZ_PointH_Where1_Set()
+    Private Sub subURTZT_PointH_Where1_Set()
 
         '    売マスﾃｰﾌﾞﾙ
 
@@ -1009,7 +1009,7 @@ Partial Public Class mFrm集計合計
         ' the item columns whose fragments begin with a comma.
         subTable_Chk_Clear() '取得項目ﾃｰﾌﾞﾙフラグのクリア
         '基本項目１From部の設定を行う
-        Call suburtzt00_基本()
+        Call subURTZT00_基本()
         '取得項目１From部の設定を行う
         Call subURTZT200_Item(int取得)
         'ﾃｰﾌﾞﾙのJoin を行う
