@@ -738,11 +738,7 @@ Partial Public Class mFrm集計合計
 
     End Sub
 
-    ''' <summary>
-    ''' Under Option Strict Off the Object argument is converted to an Integer index at run time. A
-    ''' value that cannot convert fails here.
-    ''' </summary>
-    Private Sub subLabel_Item(int取得 As Object)
+    Private Sub subLabel_Item(int取得 As Integer)
 
         Dim i As Integer
         Dim strTable As String

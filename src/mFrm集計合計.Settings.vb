@@ -84,25 +84,25 @@ Partial Public Class mFrm集計合計
             ' No conversion is done unless a customer filter is set.
             If .blnWhereFlag = False Then Exit Sub
             ' These hold the From/To customer codes before they are looked up.
-            Dim strFrom As Long = .lngFrom
-            Dim strTo As Long = .lngTo
+            Dim lng顧客From As Long = .lngFrom
+            Dim lng顧客To As Long = .lngTo
             With mobjKMF
                 .mintKaisya = gintIni会社
                 .sub顧客_Clear_All()
-                .fncGetByCCD(strFrom)
-                strFrom = .mudtKMF(0).mlngCD
+                .fncGetByCCD(lng顧客From)
+                lng顧客From = .mudtKMF(0).mlngCD
                 ' A result of 0 is taken as "not found", and the entered value is kept.
-                If strFrom = 0 Then strFrom = gPara基本(C_顧客).lngFrom
+                If lng顧客From = 0 Then lng顧客From = gPara基本(C_顧客).lngFrom
 
                 .sub顧客_Clear_All()
-                .fncGetByCCD(strTo)
+                .fncGetByCCD(lng顧客To)
                 ' The same rule applies to the upper bound. Each bound is looked up on its
                 ' own, so one may be converted while the other is kept.
-                strTo = .mudtKMF(0).mlngCD
-                If strTo = 0 Then strTo = gPara基本(C_顧客).lngTo
+                lng顧客To = .mudtKMF(0).mlngCD
+                If lng顧客To = 0 Then lng顧客To = gPara基本(C_顧客).lngTo
             End With
-            .lngFrom = strFrom
-            .lngTo = strTo
+            .lngFrom = lng顧客From
+            .lngTo = lng顧客To
         End With
     End Sub
 
