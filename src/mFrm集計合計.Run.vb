@@ -442,11 +442,7 @@ Partial Public Class mFrm集計合計
                             subMake_SQL_DKUBN101(intLoopTable)
                     End Select
                     '表示単位数分データ作成
-                    Dim intDataCo As Integer
-
-                    ' The result is the total row count in mdtb合計 so far, not just this query's
-                    ' rows, and -1 on failure.
-                    intDataCo = fncDATA_Get()
+                    fncDATA_Get()
                 End If
                 ' Also stops after a failed query, because fncDATA_Get sets gblnCancel on error.
                 If gblnCancel = True Then Exit For

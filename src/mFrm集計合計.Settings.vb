@@ -321,8 +321,6 @@ Partial Public Class mFrm集計合計
     End Sub
 
     Private Sub subBUBIKI_Item(ByVal int取得 As Integer)
-        Dim int順番 As Integer
-
         ' Every query built here is limited to DKUBN 80, whatever is chosen below.
         mstrSQL_Where = mstrSQL_Where & "  AND A.DKUBN  = 80 "
         ' Any int取得 value other than 1, 2, 3 or 35 adds no KUBN filter and no aggregate
@@ -472,8 +470,8 @@ Partial Public Class mFrm集計合計
                             ' and time to the end date and time, not a daily time window. For
                             ' example, date 12 with time 093000 gives 12093000. The time value
                             ' must stay below 1000000 for this to work.
-                            Dim lng始 As Long = CLng(gPara基本(1).lngFrom * 1000000) + .lngFrom
-                            Dim lng終 As Long = CLng(gPara基本(1).lngTo * 1000000) + .lngTo
+                            Dim lng始 As Long = gPara基本(1).lngFrom * 1000000 + .lngFrom
+                            Dim lng終 As Long = gPara基本(1).lngTo * 1000000 + .lngTo
                             mstrSQL_Where = mstrSQL_Where & "  AND  (A.S_DATE * 1000000) + A.UTIME  BETWEEN " _
                                                 & lng始 & " AND " & lng終
                         Case 3
