@@ -42,7 +42,7 @@ Partial Public Class mFrm集計合計
                             ' When the time item is also flagged, Case 2 writes a combined
                             ' date-time condition, so the date is skipped here to avoid a second,
                             ' looser filter.
-                            If Not gPara基本(2).blnWhereFlag Then
+                            If Not gPara基本(C_時間).blnWhereFlag Then
                                 If .lngFrom = .lngTo Then
                                     mstrSQL_Where = mstrSQL_Where & "  AND  A.S_DATE = " & .lngFrom
                                 ElseIf Not (.lngFrom = 0 And .lngTo >= 99999999) Then
@@ -51,9 +51,9 @@ Partial Public Class mFrm集計合計
                             End If
 
                         Case 2
-                            If gPara基本(1).blnWhereFlag Then
-                                lngDateFrom = gPara基本(1).lngFrom * 1000000 + .lngFrom
-                                lngDateTo = gPara基本(1).lngTo * 1000000 + .lngTo
+                            If gPara基本(C_日付).blnWhereFlag Then
+                                lngDateFrom = gPara基本(C_日付).lngFrom * 1000000 + .lngFrom
+                                lngDateTo = gPara基本(C_日付).lngTo * 1000000 + .lngTo
                                 ' Packing the date times 1000000 leaves six digits for UTIME. For
                                 ' example, a date of 12345678 with a time of 93000 gives
                                 ' 12345678093000, which fits in a Long. This lets a range run from

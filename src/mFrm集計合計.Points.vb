@@ -594,7 +594,7 @@ Partial Public Class mFrm集計合計
 		End If
 		' The comparison is strictly less than, so rows on the lngTo date itself are not included.
 		' gPara基本 must have index C_顧客 (12).
-		mstrSQL_From1 += "     AND B.S_DATE < " & gPara基本(1).lngTo
+		mstrSQL_From1 += "     AND B.S_DATE < " & gPara基本(C_日付).lngTo
 		' Only the lower customer bound is used, so this query covers a single customer.
 		mstrSQL_From1 += "     AND B.KYAKU  = " & gPara基本(C_顧客).lngFrom
 		mstrSQL_From1 += "     AND B.DKUBN  = 28"

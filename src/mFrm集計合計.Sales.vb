@@ -339,7 +339,7 @@ Partial Public Class mFrm集計合計
 					Case 1
 						' With a time range also set, key 2 builds a combined date-and-time
 						' condition, so a plain date filter here would be redundant.
-						If gPara基本(2).blnWhereFlag = True Then
+						If gPara基本(C_時間).blnWhereFlag = True Then
 						Else
 							If gPara基本(int基本).lngFrom = gPara基本(int基本).lngTo Then
 								mstrSQL_Where = mstrSQL_Where & "  AND  A.S_DATE = " & gPara基本(int基本).lngFrom
@@ -356,13 +356,13 @@ Partial Public Class mFrm集計合計
 						End If
 					Case 2
 
-						If gPara基本(1).blnWhereFlag = True Then
+						If gPara基本(C_日付).blnWhereFlag = True Then
 
 							' The date is shifted six digits left and the time added, e.g. date
 							' 100 and time 1234 give 100001234. With a time range but no date
 							' range, no condition is added.
-							long開始 = gPara基本(1).lngFrom * 1000000 + gPara基本(int基本).lngFrom
-							long終止 = gPara基本(1).lngTo * 1000000 + gPara基本(int基本).lngTo
+							long開始 = gPara基本(C_日付).lngFrom * 1000000 + gPara基本(int基本).lngFrom
+							long終止 = gPara基本(C_日付).lngTo * 1000000 + gPara基本(int基本).lngTo
 							mstrSQL_Where = mstrSQL_Where & "  AND  (A.S_DATE * 1000000) + A.UTIME  BETWEEN " & long開始 _
 								 & " AND " & long終止
 						Else

@@ -442,7 +442,7 @@ Partial Public Class mFrm集計合計
                             ' When a time range is also set, the date filter is built by the
                             ' time case below, so it is skipped here to avoid a second, looser
                             ' condition.
-                            If gPara基本(2).blnWhereFlag = True Then
+                            If gPara基本(C_時間).blnWhereFlag = True Then
                                 GoTo Next_Line
                             End If
                             ' An equal From and To becomes an equality test, not BETWEEN.
@@ -462,7 +462,7 @@ Partial Public Class mFrm集計合計
                         Case 2
                             ' A time range is applied only together with a date range. With no
                             ' date filter, the time filter adds nothing.
-                            If gPara基本(1).blnWhereFlag = False Then
+                            If gPara基本(C_日付).blnWhereFlag = False Then
                                 GoTo Next_Line
                             End If
                             ' Date and time are merged into one number, date × 1000000 + time,
@@ -470,8 +470,8 @@ Partial Public Class mFrm集計合計
                             ' and time to the end date and time, not a daily time window. For
                             ' example, date 12 with time 093000 gives 12093000. The time value
                             ' must stay below 1000000 for this to work.
-                            Dim lng始 As Long = gPara基本(1).lngFrom * 1000000 + .lngFrom
-                            Dim lng終 As Long = gPara基本(1).lngTo * 1000000 + .lngTo
+                            Dim lng始 As Long = gPara基本(C_日付).lngFrom * 1000000 + .lngFrom
+                            Dim lng終 As Long = gPara基本(C_日付).lngTo * 1000000 + .lngTo
                             mstrSQL_Where = mstrSQL_Where & "  AND  (A.S_DATE * 1000000) + A.UTIME  BETWEEN " _
                                                 & lng始 & " AND " & lng終
                         Case 3

@@ -141,9 +141,9 @@ Partial Public Class mFrm集計合計
     ''' These arrays use the same upper bounds as C_基本, C_明細 and C_取得. The builders index them with
     ''' the same numbers as gPara基本, gPara明細 and gPara取得.
     ''' </summary>
-    Private mstr基本(31) As String  'UPGRADE_WARNING: 配列 mstr基本 には、下限 0 を指定する必要があります。 のクリックをクリックしてください。
-    Private mstr明細(40) As String   'UPGRADE_WARNING: 配列 mstr明細 には、下限 0 を指定する必要があります。 のクリックをクリックしてください。
-    Private mstr取得(64) As String  'UPGRADE_WARNING: 配列 mstr取得 には、下限 0 を指定する必要があります。 のクリックをクリックしてください。
+    Private mstr基本(C_基本) As String  'UPGRADE_WARNING: 配列 mstr基本 には、下限 0 を指定する必要があります。 のクリックをクリックしてください。
+    Private mstr明細(C_明細) As String   'UPGRADE_WARNING: 配列 mstr明細 には、下限 0 を指定する必要があります。 のクリックをクリックしてください。
+    Private mstr取得(C_取得) As String  'UPGRADE_WARNING: 配列 mstr取得 には、下限 0 を指定する必要があります。 のクリックをクリックしてください。
 
     Private mintGroup(25) As Integer 'UPGRADE_WARNING: 配列 mintGroup には、下限 0 を指定する必要があります。 のクリックをクリックしてください。
 
@@ -632,7 +632,7 @@ Partial Public Class mFrm集計合計
                             ' When item 2 also has a WHERE flag, the date range is skipped. Case 2
                             ' adds nothing in this subquery, so in that case Z has no date
                             ' condition at all.
-                            If gPara基本(2).blnWhereFlag Then Exit Select
+                            If gPara基本(C_時間).blnWhereFlag Then Exit Select
 
                             ' An equal from and to gives an equality test, so 0 to 0 selects only
                             ' rows where S_DATE = 0.
