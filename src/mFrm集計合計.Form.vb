@@ -193,10 +193,10 @@ Partial Public Class mFrm集計合計
         'btnCancel
         '
         Me.btnCancel.Font = New System.Drawing.Font("MS UI Gothic", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.btnCancel.Location = New System.Drawing.Point(C_取得, 104)
+        Me.btnCancel.Location = New System.Drawing.Point(64, 104)
         Me.btnCancel.Name = "btnCancel"
         Me.btnCancel.Size = New System.Drawing.Size(140, 32)
-        Me.btnCancel.TabIndex = C_担当
+        Me.btnCancel.TabIndex = 11
         Me.btnCancel.Text = "中　止"
         Me.btnCancel.UseVisualStyleBackColor = True
         '
@@ -206,7 +206,7 @@ Partial Public Class mFrm集計合計
         Me.Label1.Location = New System.Drawing.Point(16, 16)
         Me.Label1.Name = "Label1"
         Me.Label1.Size = New System.Drawing.Size(240, 32)
-        Me.Label1.TabIndex = C_商品
+        Me.Label1.TabIndex = 10
         Me.Label1.Text = "集計中です。しばらくお待ちください。"
         Me.Label1.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
@@ -472,17 +472,17 @@ Partial Public Class mFrm集計合計
         mstr明細(7) = "_NEBKS"
         mstr明細(8) = "_OTAXT"
         mstr明細(9) = "_ITAXT"
-        mstr明細(C_商品) = "_HTAXT"
-        mstr明細(C_担当) = "_OTAX"
-        mstr明細(C_顧客) = "_ITAX"
-        mstr明細(C_客層) = "_DKEIN"
-        mstr明細(C_酒級) = "_SNEBK"
-        mstr明細(C_予１) = "_SOURYO"
+        mstr明細(10) = "_HTAXT"
+        mstr明細(11) = "_OTAX"
+        mstr明細(12) = "_ITAX"
+        mstr明細(13) = "_DKEIN"
+        mstr明細(14) = "_SNEBK"
+        mstr明細(15) = "_SOURYO"
         mstr明細(16) = "_ZPOINT"
-        mstr明細(C_予３) = "_APOINT"
-        mstr明細(C_時間帯) = "_TPOINT"
-        mstr明細(C_予５) = "_KPOINT"
-        mstr明細(C_予６) = "_RPOINT"
+        mstr明細(17) = "_APOINT"
+        mstr明細(18) = "_TPOINT"
+        mstr明細(19) = "_KPOINT"
+        mstr明細(20) = "_RPOINT"
         mstr明細(21) = "_UDATE"
         mstr明細(22) = "_KYAKU"
         mstr明細(23) = "_NAME"
@@ -493,7 +493,7 @@ Partial Public Class mFrm集計合計
         mstr明細(28) = "_ADDR2"
         mstr明細(29) = "_ADDR3"
         mstr明細(30) = "_MAIL1"
-        mstr明細(C_基本) = "_SKUBN1"
+        mstr明細(31) = "_SKUBN1"
         mstr明細(32) = "_SKUBN2"
         mstr明細(33) = "_SKUBN3"
         mstr明細(34) = "_YUKODATE"
@@ -514,17 +514,17 @@ Partial Public Class mFrm集計合計
         mstr取得(7) = "URI_T3"
         mstr取得(8) = "URI_T4"
         mstr取得(9) = "URI_T5"
-        mstr取得(C_商品) = "URI_T6"
-        mstr取得(C_担当) = "URI_T7"
-        mstr取得(C_顧客) = "URI_T8"
-        mstr取得(C_客層) = "URI_T9"
-        mstr取得(C_酒級) = "URI_T10"
-        mstr取得(C_予１) = "URI_POINT"
+        mstr取得(10) = "URI_T6"
+        mstr取得(11) = "URI_T7"
+        mstr取得(12) = "URI_T8"
+        mstr取得(13) = "URI_T9"
+        mstr取得(14) = "URI_T10"
+        mstr取得(15) = "URI_POINT"
         mstr取得(16) = "URI_P"
-        mstr取得(C_予３) = "URI_KYAKU"
-        mstr取得(C_時間帯) = "URI_DKUBN"
-        mstr取得(C_予５) = "URI_LP"
-        mstr取得(C_予６) = "URI_PH"
+        mstr取得(17) = "URI_KYAKU"
+        mstr取得(18) = "URI_DKUBN"
+        mstr取得(19) = "URI_LP"
+        mstr取得(20) = "URI_PH"
         mstr取得(21) = "SIR"
         mstr取得(22) = "SIR_H"
         mstr取得(23) = "SIR_N"
@@ -535,7 +535,7 @@ Partial Public Class mFrm集計合計
         mstr取得(28) = "     "
         mstr取得(29) = "IRKYAKU"
         mstr取得(30) = "KEIHI_51"
-        mstr取得(C_基本) = "KEIHI_52"
+        mstr取得(31) = "KEIHI_52"
         mstr取得(32) = "KEIHI_53"
         mstr取得(33) = "     "
         mstr取得(34) = "URI_HT"
@@ -544,7 +544,7 @@ Partial Public Class mFrm集計合計
         mstr取得(37) = "LABEL"
         mstr取得(38) = "DKUBN_ALL"
         mstr取得(39) = "     "
-        mstr取得(C_明細) = "     "
+        mstr取得(40) = "     "
         mstr取得(41) = "TOT1"
         mstr取得(42) = "TOT2"
         mstr取得(43) = "TOT3"

@@ -3,13 +3,10 @@ Imports Oracle.DataAccess.Client
 Partial Public Class mFrm集計合計
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' C_明細 is also the bound just below the total tables 41 to 49.
-    ''' </summary>
     Private Const C_明細 As Integer = 40 '明細項目数
     '---------------------------------------------
     ''' <summary>
-    ''' C_予６ is item 20 of 基本, 明細 and 取得.
+    ''' C_予６ is key 20 of 基本.
     ''' </summary>
     Private Const C_予６ As Integer = 20
 
@@ -48,7 +45,7 @@ Partial Public Class mFrm集計合計
                                 ' Tables 41 to 49 get no query of their own. Their columns are
                                 ' filled by an expression over other tables, which subDtb_Total
                                 ' builds on this empty start.
-                                If intLoopTable > C_明細 And intLoopTable < 50 Then
+                                If intLoopTable > 40 And intLoopTable < 50 Then
                                     mdtb合計.Columns(strItemName).Expression = ""
                                 End If
                         End Select
@@ -80,7 +77,7 @@ Partial Public Class mFrm集計合計
                         For intLoopItem_sum = 1 To C_取得
                             ' Only tables below 40 or above 49 feed a total, so a total column
                             ' never refers to another total column.
-                            If intLoopItem_sum < C_明細 OrElse intLoopItem_sum > 49 Then
+                            If intLoopItem_sum < 40 OrElse intLoopItem_sum > 49 Then
                                 Select Case intLoopTable
                                     Case 41
                                         ' For each total table 41 to 49, the intTotalNN field on a
@@ -352,7 +349,7 @@ Partial Public Class mFrm集計合計
         For intLoopTable = 1 To C_取得
             ' Tables 41 to 49 are skipped here because their values come from column expressions,
             ' not from a query.
-            If intLoopTable <= C_明細 OrElse intLoopTable >= 50 Then
+            If intLoopTable <= 40 OrElse intLoopTable >= 50 Then
                 ' The bar runs against C_取得, so it still advances on skipped and unselected
                 ' tables.
                 pbrsyori.Value = intLoopTable

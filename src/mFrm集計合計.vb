@@ -152,8 +152,7 @@ Partial Public Class mFrm集計合計
     Private mstrSQL_From2 As String  'FROM 追加 2014/11/18
     Private mstrSQL_Where1 As String  'Where
     ''' <summary>
-    ''' Indexes 0 to 10 are valid. C_分類 (5) is within range, but C_担当 (11) itself would be out of
-    ''' range.
+    ''' Indexes 0 to 10 are valid. C_担当 (11) itself would be out of range.
     ''' </summary>
     Private blnTable(C_担当 - 1) As Boolean
 
@@ -731,11 +730,11 @@ Partial Public Class mFrm集計合計
 
                         Case 20
                             ' The open-range check comes first, so subKMF_Add runs only when the
-                            ' range actually filters and blnTable(C_分類) is still False.
+                            ' range actually filters and blnTable(5) is still False.
                             If .lngFrom = 0 And .lngTo >= 99999 Then
                                 'なにもしない
                             Else
-                                If blnTable(C_分類) = False Then
+                                If blnTable(5) = False Then
                                     Call subKMF_Add()
                                 End If
                                 If .lngFrom = .lngTo Then
