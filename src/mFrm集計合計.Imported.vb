@@ -535,14 +535,14 @@ Partial Public Class mFrm集計合計
 
         '   どこのテーブルを使うかチェックしている
         Call subURTZT00_基本()
-        Call subUrtztテンダー_Item(int取得)
+        Call subURTZTテンダー_Item(int取得)
         Call subURTZT00_Where()
 
         mstrSQL = mstrSQL_Head & mstrSQL_Item & mstrSQL_From & mstrSQL_Where & mstrSQL_Group
 
     End Sub
 
-    Private Sub subUrtztテンダー_Item(int取得 As Integer)
+    Private Sub subURTZTテンダー_Item(int取得 As Integer)
 
         Dim i As Integer
         Dim strTable As String
